@@ -59,6 +59,17 @@ Partial Public Class frmMain
         txtPreview.Text = pText
     End Sub
 #End Region
+#Region "Write a section's leftover values to its own text file"
+    Private Sub InsertInfo(ByVal fileName As String, ByVal info As Hashtable)
+        Dim linkHash As DictionaryEntry
+        ' The file is replaced on each call and holds one line per entry, as in the preview tab.
+        Using writeFile As IO.StreamWriter = IO.File.CreateText(Application.StartupPath & "\" & fileName)
+            For Each linkHash In info
+                writeFile.WriteLine("Key = " & TrimComplete(linkHash.Key) & ", Value = " & TrimComplete(linkHash.Value))
+            Next
+        End Using
+    End Sub
+#End Region
 #Region "To insert ince in table and return the primary key value"
     '======================================================================
     'Private Sub Linkthesaurus(String Type) 

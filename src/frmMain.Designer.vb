@@ -86,7 +86,7 @@ Partial Class frmMain
         '
         Me.MenuStrip.Dock = System.Windows.Forms.DockStyle.None
         Me.MenuStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuFile, Me.mnuEdit, Me.mnuTools, Me.mnuHelp})
-        Me.MenuStrip.Location = New System.Drawing.Point(0, 25)
+        Me.MenuStrip.Location = New System.Drawing.Point(0, 0)
         Me.MenuStrip.Name = "MenuStrip"
         Me.MenuStrip.Size = New System.Drawing.Size(772, 26)
         Me.MenuStrip.TabIndex = 1
@@ -248,6 +248,7 @@ Partial Class frmMain
         '
         Me.ToolStripContainer.TopToolStripPanel.Controls.Add(Me.tlsMain)
         Me.ToolStripContainer.TopToolStripPanel.Controls.Add(Me.MenuStrip)
+        Me.ToolStripContainer.TopToolStripPanel.MinimumSize = New System.Drawing.Size(0, 51)
         '
         'SplitContainer
         '
