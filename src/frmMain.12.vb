@@ -513,7 +513,7 @@ Partial Public Class frmMain
             Dim cmdText As String
             cmdText = "INSERT INTO ARCCS (ZoneIdentifier) " & _
             " VALUES (?)"
-            strSQL = "SELECT Max(ARCSSID) " & _
+            strSQL = "SELECT Max(ARCCSID) " & _
                 "FROM ARCCS;"
 
             'non select command
@@ -533,7 +533,7 @@ Partial Public Class frmMain
 
             EncodingMethod()
 
-            strSQL = "INSERT INTO SRGCS (GcSName, ARCSSID, OtherGSDef, EMID) " & _
+            strSQL = "INSERT INTO SRGCS (GcSName, ARCCSID, OtherGSDef, EMID) " & _
                        " VALUES (?, ?, ?, ?)"
 
             'non select command
@@ -710,14 +710,14 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Resets the data by copying the blank database over the working one. FileCopy overwrites the
     ''' target, but On Error Resume Next hides any failure, such as the target being open, so the
-    ''' reset can do nothing without notice. The paths are fixed absolute paths, not
-    ''' |DataDirectory|. They only reach the database the other methods use when both point to the
-    ''' same folder.
+    ''' reset can do nothing without notice. Both files are in the folder that |DataDirectory| names,
+    ''' where the other methods read the database.
     ''' </summary>
     Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click
         On Error Resume Next
-        Dim rstFiles As String = "F:\GEOL 428\v0.4\XMLParser\bin\Debug\Database\Blank.mdb"
-        Dim wewwwww As String = "F:\GEOL 428\v0.4\XMLParser\bin\Debug\Database\MetadataSpatialGDB.mdb"
+        Dim dataFolder As String = If(CStr(AppDomain.CurrentDomain.GetData("DataDirectory")), Application.StartupPath)
+        Dim rstFiles As String = dataFolder & "\Blank.mdb"
+        Dim wewwwww As String = dataFolder & "\MetadataSpatialGDB.mdb"
         FileCopy(rstFiles, wewwwww)
     End Sub
 

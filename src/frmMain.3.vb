@@ -143,6 +143,7 @@ Partial Public Class frmMain
                 If reader.Name = "MetaID" Then
                   Information.Add(subReader.Name, subReader.ReadString())
                   metaFound = True
+                  esriFound = True
                   SecondQuote = Information("MetaID").ToString().IndexOf("}")
                   TrimMetaID = Information("MetaID").ToString().Substring(1, SecondQuote - 1)
                 Else
@@ -150,8 +151,6 @@ Partial Public Class frmMain
                 End If
               End If
             Loop
-          Case Else
-            esriFound = False
         End Select
       End If
     Loop

@@ -1200,6 +1200,7 @@ Partial Public Class frmMain
             InsertInfo("eainfo.txt", eainfo)
             InsertInfo("distinfo.txt", distinfo)
             InsertInfo("metainfo.txt", metainfo)
+            PrintHash()
 
         Catch ex As Exception
             ' Any failure, such as a missing file or malformed XML, ends the parse with only a
