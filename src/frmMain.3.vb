@@ -43,6 +43,8 @@ Partial Public Class frmMain
       Dim i As Integer
       Dim stepValue As Integer = CInt(100 / lstXMLFiles.Items.Count)
       Try
+        ' Selecting each file clears what the last parse left, so no file starts selected.
+        lstXMLFiles.SelectedIndex = -1
         For i = 0 To lstXMLFiles.Items.Count - 1
           lstXMLFiles.SelectedIndex = i
           Me.ParseTheFile(lstXMLFiles.Items(lstXMLFiles.SelectedIndex).ToString())
@@ -66,6 +68,7 @@ Partial Public Class frmMain
       ProgBar.Maximum = lstXMLFiles.Items.Count
       stepValue = CInt(ProgBar.Maximum / lstXMLFiles.Items.Count)
       Try
+        lstXMLFiles.SelectedIndex = -1
         For i = 0 To lstXMLFiles.Items.Count - 1
           lstXMLFiles.SelectedIndex = i
           Me.ReadMetaID(lstXMLFiles.Items(lstXMLFiles.SelectedIndex).ToString())
