@@ -93,6 +93,10 @@ Partial Public Class frmMain
     My.Forms.AboutBox.Show()
   End Sub
 
+  Private Sub IndexToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles IndexToolStripMenuItem.Click
+    Help.ShowHelp(Me, HelpProvider1.HelpNamespace)
+  End Sub
+
   Private Sub btnOpen_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOpen.Click
     mnuOpen_Click(Me, e)
   End Sub
