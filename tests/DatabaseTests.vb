@@ -25,7 +25,8 @@ Public Class DatabaseTests
             Assert.Equal("Equirectangular", d.Query("SELECT MapProjName" & String.Format(record, "SRGeneral", "SpatialRefenceID", "SpatialReferenceID"))(0))
             Assert.Equal("Consistent", d.Query("SELECT LogicalConsistencyReport" & String.Format(record, "DQGeneral", "DQ_General_RecordID", "DQ_General_RecordID"))(0))
             Assert.Equal("Gauge attributes", d.Query("SELECT EntityAttributeOverview" & String.Format(record, "EAGeneral", "EntityAttributeInfoID", "EntityAttributeInfoID"))(0))
-            Assert.Equal(New Object() {"LEVEL", "STATION"}, d.Query("SELECT Attriblabel" & String.Format(record, "LinkEAAttribute", "EntityAttributeInfoID", "EntityAttributeInfoID").Replace(" WHERE", " JOIN EAAttribute ON LinkEAAttribute.EA_Attribute_RecordID = EAAttribute.EA_Attribute_RecordID WHERE") & " ORDER BY Attriblabel"))
+            Assert.Equal(New Object() {"LEVEL", "STATION"}, d.Query("SELECT Attriblabel FROM IDGeneral JOIN LinkEAAttribute ON IDGeneral.EntityAttributeInfoID = LinkEAAttribute.EntityAttributeInfoID" &
+                " JOIN EAAttribute ON LinkEAAttribute.EA_Attribute_RecordID = EAAttribute.EA_Attribute_RecordID WHERE ID_General_RecordID = '" & MetaID & "' ORDER BY Attriblabel"))
             Assert.Equal("Downloadable Data", d.Query("SELECT ResourceDescription" & String.Format(record, "DIGeneral", "DistributionInfoID", "DistributionInfoID"))(0))
             Assert.Equal("Vector", d.Query("SELECT DirectSpatialRef" & String.Format(record, "DOGeneral", "DataOrganizationID", "DataOrganizationID"))(0))
             Assert.Equal("20080120", d.Query("SELECT MetadataDate" & String.Format(record, "MRGeneral", "MetadataReferenceID", "MetadataReferenceID"))(0))

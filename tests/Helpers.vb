@@ -57,7 +57,7 @@ Friend Class Driver
                 Dim buttons = open.Controls.OfType(Of Button)()
                 Dim chosen As Button = If(buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = MessageAnswer), buttons.First())
                 open.BeginInvoke(New Action(AddressOf chosen.PerformClick))
-            ElseIf text Is Nothing AndAlso Answer IsNot Nothing AndAlso Not answering Then
+            ElseIf Answer IsNot Nothing AndAlso Not answering Then
                 ' A dialog that is still open after its answer, say because it showed a warning
                 ' first, is answered again.
                 answering = True
