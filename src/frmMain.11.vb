@@ -338,18 +338,16 @@ Partial Public Class frmMain
                         enumdom = Convert.ToString(DBreader.Item(0))
                     End If
                     DBreader.Close()
-
+                    ' Each enumerated value is linked inside the loop, one link row per value.
+                    sqlstr = "INSERT INTO LinkAttributeDomain (EA_Attribute_RecordID, EnuDomainID) " _
+                                  & " VALUES (?, ?)"
+                    Cmd.CommandText = sqlstr
+                    Cmd.Connection = Conn
+                    Cmd.Parameters.AddWithValue("?", attributeID)
+                    Cmd.Parameters.AddWithValue("?", enumdom)
+                    Cmd.ExecuteNonQuery()
+                    Cmd.Parameters.Clear()
                 Next
-                ' Runs once after the loop, with enumdom holding the key of the last value
-                ' inserted.
-                sqlstr = "INSERT INTO LinkAttributeDomain (EA_Attribute_RecordID, EnuDomainID) " _
-                              & " VALUES (?, ?)"
-                Cmd.CommandText = sqlstr
-                Cmd.Connection = Conn
-                Cmd.Parameters.AddWithValue("?", attributeID)
-                Cmd.Parameters.AddWithValue("?", enumdom)
-                Cmd.ExecuteNonQuery()
-                Cmd.Parameters.Clear()
             End If
 
             '****Range***

@@ -709,16 +709,18 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' Resets the data by copying the blank database over the working one. FileCopy overwrites the
-    ''' target, but On Error Resume Next hides any failure, such as the target being open, so the
-    ''' reset can do nothing without notice. Both files are in the folder that |DataDirectory| names,
-    ''' where the other methods read the database.
+    ''' target; a failure, such as the target being open, is shown in a message box. Both files are
+    ''' in the folder that |DataDirectory| names, where the other methods read the database.
     ''' </summary>
     Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click
-        On Error Resume Next
         Dim dataFolder As String = If(CStr(AppDomain.CurrentDomain.GetData("DataDirectory")), Application.StartupPath)
         Dim rstFiles As String = dataFolder & "\Blank.mdb"
         Dim wewwwww As String = dataFolder & "\MetadataSpatialGDB.mdb"
-        FileCopy(rstFiles, wewwwww)
+        Try
+            FileCopy(rstFiles, wewwwww)
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
     End Sub
 
 End Class

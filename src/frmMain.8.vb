@@ -9,8 +9,8 @@ Partial Public Class frmMain
     ''' cleared in this method.
     ''' </summary>
     Private Sub ParseTheFile(ByRef XMLFile As String)
+        Dim xmltxtRead As XmlTextReader = Nothing
         Try
-            Dim xmltxtRead As XmlTextReader
             Dim xmlRead As XmlReader
             Dim name As String
             Dim x As Integer
@@ -82,9 +82,8 @@ Partial Public Class frmMain
                 'clear preview window
                 Me.txtPreview.Text = ""
 
-                ' The cursor returns to default only at the end of this branch. An exception
-                ' during the read jumps to the outer Catch, which skips the Close and the cursor
-                ' reset.
+                ' The cursor returns to default at the end of this branch, or in the outer Catch
+                ' when an exception ends the read, which closes the file there too.
                 Me.Cursor = Cursors.WaitCursor
 
                 'Create instance of the XmlTextReader class.
@@ -566,8 +565,10 @@ Partial Public Class frmMain
                                                                     datastate.RemoveAt(0)
                                                                     datapostal.RemoveAt(0)
                                                                     datacountry.RemoveAt(0)
-                                                                    dataemail.RemoveAt(0)
-                                                                    dataphone.RemoveAt(0)
+                                                                    ' A contact may have no e-mail or phone, and only
+                                                                    ' these two lists are not padded.
+                                                                    If dataemail.Count > 0 Then dataemail.RemoveAt(0)
+                                                                    If dataphone.Count > 0 Then dataphone.RemoveAt(0)
 
                                                                     'clear arrays
 
@@ -649,6 +650,9 @@ Partial Public Class frmMain
 
                                                         End If
                                                     End If
+                                                    ' Taken after any flush above, so it goes with the
+                                                    ' source this typesrc starts.
+                                                    datasrctyp = value
                                                     datescrccount = datescrccount + 1
                                                 Case "cntper"
                                                     contactcpers.Add(value)
@@ -929,12 +933,16 @@ Partial Public Class frmMain
                                                         ' attrkey at 2. Each later one differs from
                                                         ' attrprevkey and writes the previous attribute
                                                         ' before taking the new label. attrdef, attrdefs,
-                                                        ' attrgentype and attrmres are not reset, so an
-                                                        ' attribute lacking one of them is written with the
-                                                        ' previous attribute's value.
+                                                        ' attrgentype and attrmres are emptied with it, so
+                                                        ' an attribute lacking one of them is written
+                                                        ' without it.
                                                         If attrprevkey <> attrkey And attrkey <> 1 Then
                                                             Attribute(attrlabl, attrdef, attrdefs, attrgentype, attrmres)
                                                             attrlabl = contentstr
+                                                            attrdef = ""
+                                                            attrdefs = ""
+                                                            attrgentype = ""
+                                                            attrmres = ""
                                                             attrprevkey = attrkey
                                                         End If
                                                     End If
@@ -1205,6 +1213,8 @@ Partial Public Class frmMain
         Catch ex As Exception
             ' Any failure, such as a missing file or malformed XML, ends the parse with only a
             ' message box.
+            If xmltxtRead IsNot Nothing Then xmltxtRead.Close()
+            Me.Cursor = Cursors.Default
             MsgBox(ex.Message)
         End Try
     End Sub

@@ -32,6 +32,26 @@ Public Class DatabaseTests
             Assert.Equal("20080120", d.Query("SELECT MetadataDate" & String.Format(record, "MRGeneral", "MetadataReferenceID", "MetadataReferenceID"))(0))
             ' An Equirectangular reference is stored in ARCCS, under the SRGCS row of its record.
             Assert.Equal(New Object() {5L, 5L}, d.Query("SELECT ZoneIdentifier FROM SRGCS JOIN ARCCS ON SRGCS.ARCCSID = ARCCS.ARCCSID"))
+            ' Each attribute keeps its own values: STATION is linked to both of its enumerated
+            ' values, and LEVEL, which names no definition source, does not take STATION's.
+            Assert.Equal(New Object() {"A", "A", "I", "I"}, d.Query("SELECT DomainValue FROM EAAttribute JOIN LinkAttributeDomain ON EAAttribute.EA_Attribute_RecordID = LinkAttributeDomain.EA_Attribute_RecordID" &
+                " JOIN EnumeratedDomain ON LinkAttributeDomain.EnuDomainID = EnumeratedDomain.EnuDomainID WHERE Attriblabel = 'STATION' ORDER BY DomainValue"))
+            Assert.Equal(New Object() {"", ""}, d.Query("SELECT AttribDefSource FROM EAAttribute WHERE Attriblabel = 'LEVEL'"))
+            ' The source's type is its media.
+            Assert.Equal(New Object() {"paper", "paper"}, d.Query("SELECT SourceMedia FROM DQSourceInfo"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EachProcessStepKeepsItsDescriptionWhenAContactHasNoEmail()
+        Using d As New Driver
+            ' The first step's contact has two addresses and no e-mail; a second step follows.
+            d.Form.lstXMLFiles.Items.Add(d.Sample("steps.xml",
+                "<cntemail>di@example.org</cntemail>", "<cntaddr><addrtype>physical</addrtype><address>5 Main St</address><city>Capital</city><state>IL</state><postal>62705</postal><country>USA</country></cntaddr>",
+                "</procstep>", "</procstep><procstep><procdesc>Checked</procdesc><procdate>2008</procdate></procstep>"))
+            d.Click("mnuParse_Click")
+            Assert.Equal({"Complete Inserting to Database!"}, d.Messages)
+            Assert.Equal(New Object() {"Digitized", "Checked"}, d.Query("SELECT Description FROM DQProcesses ORDER BY ProcessID"))
         End Using
     End Sub
 
@@ -113,6 +133,14 @@ Public Class DatabaseTests
             d.Form.lstXMLFiles.Items.Add(d.Sample("one.xml"))
             d.Click("mnuParse_Click")
             Assert.Equal(1L, d.Query("SELECT COUNT(*) FROM IDGeneral")(0))
+            ' Without the blank database the reset cannot copy it, and says so.
+            Dim blank As String = Path.Combine(d.DataFolder, "Blank.mdb")
+            File.Move(blank, blank & ".away")
+            d.Click("ToolStripButton1_Click")
+            Assert.Equal(2, d.Messages.Count)
+            Assert.Contains("Blank.mdb", d.Messages(1))
+            Assert.Equal(1L, d.Query("SELECT COUNT(*) FROM IDGeneral")(0))
+            File.Move(blank & ".away", blank)
             d.Click("ToolStripButton1_Click")
             Assert.True(Counts(d).Values.All(Function(n) n = 0))
         End Using
