@@ -165,12 +165,13 @@ Partial Public Class frmMain
                 Select Case CStr(descitem.Key)
                     Case "SupSecurityCmd"
                         commd.Connection = connection
-                        ' A failed insert is only shown in a message box, and processing goes on.
-                        ' The Max that follows then returns the newest earlier row's key, if any.
+                        ' A failed insert is shown in a message box and its key is not read, so
+                        ' the key keeps "null" rather than the newest earlier row's key.
                         Try
                             commd.ExecuteNonQuery()
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            Continue Do
                         End Try
                         ' The new row's key is taken as the largest key in the table. That holds
                         ' only while no other writer inserts into this table between the insert
@@ -193,6 +194,7 @@ Partial Public Class frmMain
                             commd.ExecuteNonQuery()
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            Continue Do
                         End Try
                         readCit = "SELECT Max(AccessUseConstraintID) FROM SupAccessConstraints;"
                         commd.CommandText = readCit
@@ -209,6 +211,7 @@ Partial Public Class frmMain
                             commd.ExecuteNonQuery()
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            Continue Do
                         End Try
                         readCit = "SELECT Max(TimePeriodID) FROM SupTimePeriod;"
                         commd.CommandText = readCit
@@ -225,6 +228,7 @@ Partial Public Class frmMain
                             commd.ExecuteNonQuery()
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            Continue Do
                         End Try
                         readCit = "SELECT Max(SpatialDomainID) FROM IDSpatialDomain;"
                         commd.CommandText = readCit
@@ -241,6 +245,7 @@ Partial Public Class frmMain
                             commd.ExecuteNonQuery()
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            Continue Do
                         End Try
                         readCit = "SELECT Max(CitationID) FROM SupCitation;"
                         commd.CommandText = readCit
@@ -250,12 +255,14 @@ Partial Public Class frmMain
                         If citReadr.Read Then
                             citationkey = Convert.ToString(citReadr(0))
                         End If
+                        citReadr.Close()
                     Case "IDBrsGraphSQLCmd"
                         commd.Connection = connection
                         Try
                             commd.ExecuteNonQuery()
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            Continue Do
                         End Try
                         readCit = "SELECT Max(GraphicID) FROM IDBrowseGraphic;"
                         commd.CommandText = readCit
@@ -375,6 +382,7 @@ Partial Public Class frmMain
                             commd.ExecuteNonQuery()
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            Continue Do
                         End Try
                         DISql = "SELECT Max(OnlineOptionID) From DIOnlineOption;"
                         commd.CommandText = DISql
@@ -392,6 +400,7 @@ Partial Public Class frmMain
                             commd.ExecuteNonQuery()
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            Continue Do
                         End Try
                         DISql = "SELECT Max(OfflineOptionID) From DIOfflineOption;"
                         commd.CommandText = DISql
@@ -604,7 +613,7 @@ Partial Public Class frmMain
     End Sub
     ''' <summary>
     ''' This method inserts one SupTimePeriod row and stores its key in the timekey field for
-    ''' DI_General. A failed insert is only reported, and the previous largest key is then kept.
+    ''' DI_General. A failed insert is reported and leaves timekey empty.
     ''' </summary>
     Private Sub TimePeriod(ByVal Calendar As String, ByVal BeginDate As String, ByVal EndDate As String, ByVal Currentness As String)
 
@@ -630,6 +639,8 @@ Partial Public Class frmMain
                 citcommand.ExecuteNonQuery()
             Catch ex As Exception
                 MsgBox(ex.Message)
+                timekey = ""
+                Exit Sub
             End Try
 
             ' The same largest-key rule applies here: the result is right only if no other insert

@@ -93,7 +93,10 @@ Partial Public Class frmMain
             Try
                 oleDbCommand.ExecuteNonQuery()
             Catch ex As Exception
+                ' With no row written there is no key to read, and the keywords get none.
                 MsgBox(ex.Message)
+                If Type = "theme" Then thesauruskey = "" Else placethesaurus = ""
+                Exit Sub
             End Try
             oleDbCommand.Parameters.Clear()
 
@@ -152,7 +155,9 @@ Partial Public Class frmMain
                 Try
                     list.ExecuteNonQuery()
                 Catch ex As Exception
+                    ' A keyword that was not written is not linked.
                     MsgBox(ex.Message)
+                    Continue For
                 End Try
                 list.Parameters.Clear()
 
@@ -257,7 +262,10 @@ Partial Public Class frmMain
             Try
                 oleDbCommand.ExecuteNonQuery()
             Catch ex As Exception
+                ' With no contact row, nothing is linked to it and contactkey is left empty.
                 MsgBox(ex.Message)
+                contactkey = ""
+                Exit Sub
             End Try
             oleDbCommand.Parameters.Clear()
 
@@ -418,7 +426,8 @@ Partial Public Class frmMain
                     sCheck = Mid(sResults, lP, 1)
                     If (Asc(sCheck) > 32) Then Exit For
                 Next lP
-
+                'remove the right side
+                sResults = Mid(sResults, 1, lP)
             End If
 
 
