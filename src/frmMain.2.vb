@@ -147,7 +147,7 @@ Partial Public Class frmMain
         ' 
         '*******************************************************************
         'Set up the Save File Diaglog.
-        dlgSaveFile.InitialDirectory = Application.ExecutablePath
+        dlgSaveFile.InitialDirectory = Application.StartupPath
         dlgSaveFile.Filter = "Text File (*.txt)|*.txt|All Files|*.*"
         ' The parts are not zero-padded, so month 1 with day 11 and month 11 with day 1 both give
         ' "111" before the year digits.
@@ -157,13 +157,16 @@ Partial Public Class frmMain
         If dlgSaveFile.ShowDialog = Windows.Forms.DialogResult.OK Then
             Dim writeFile As StreamWriter
             ' File.CreateText replaces any existing file of that name. An empty log still produces
-            ' an empty file.
-            writeFile = File.CreateText(dlgSaveFile.FileName)
-            writeFile.Write(logFile)
-
-            ' Disposing the writer flushes the buffered log text to the file.
-            writeFile.Dispose()
-            writeFile.Close()
+            ' an empty file. A file that cannot be written is reported in a message box.
+            Try
+                writeFile = File.CreateText(dlgSaveFile.FileName)
+                Using writeFile
+                    writeFile.Write(logFile)
+                    ' Disposing the writer at End Using flushes the buffered log text to the file.
+                End Using
+            Catch ex As Exception
+                MsgBox(ex.Message)
+            End Try
 
         End If
 

@@ -28,6 +28,7 @@ Partial Public Class frmMain
     y += printFont.Height * 4
     rect = New Rectangle(x, y, 600, 850)
     e.Graphics.DrawString(logFile, printFont, Brushes.Black, rect)
+    printFont.Dispose()
   End Sub
 
   Private Function PreparePrintDocument() As System.Drawing.Printing.PrintDocument
@@ -161,6 +162,7 @@ Partial Public Class frmMain
         End Select
       End If
     Loop
+    reader.Close()
     If Not esriFound Then TrimMetaID = ""
   End Sub
 
@@ -170,8 +172,9 @@ Partial Public Class frmMain
     Dim exists As Boolean = False
     nodeText = ""
     Dim elementName As String
+    Dim reader As XmlTextReader = Nothing
     Try
-      Dim reader As New XmlTextReader(XMLFile)
+      reader = New XmlTextReader(XMLFile)
       reader.WhitespaceHandling = WhitespaceHandling.None
       Do While reader.Read()
         If reader.NodeType = XmlNodeType.Element Then
@@ -202,6 +205,7 @@ Partial Public Class frmMain
       reader.Close()
       Me.Cursor = Cursors.Default
     Catch ex As Exception
+      If reader IsNot Nothing Then reader.Close()
       MsgBox(ex.Message)
     End Try
     exists = FieldExists(OnlineLinkage)

@@ -293,7 +293,7 @@ Partial Public Class frmMain
                 Next index
             End If
             'delete all the keywords
-            If ThesaurusList.Count > 0 And KeywordList.Count > 0 Then
+            If KeywordList.Count > 0 Then
                 For index = 0 To KeywordList.Count - 1
                     strSQL = "DELETE FROM LinkIDGeneralIDKeywords WHERE RecordNum=" & DeleteRecordnum & " and keywordID=" & CType(KeywordList(index).ToString, Long) & ";"
                     cmd.CommandText = strSQL

@@ -25,7 +25,7 @@ Partial Public Class frmMain
 
             DBComm = New System.Data.OleDb.OleDbCommand()
 
-            sql = "SELECT GCSID FROM SRGeneral WHERE SpatialReferenceID=" & DeleteSRID & ";"
+            sql = "SELECT GCSID FROM SRGeneral WHERE SpatialReferenceID=" & DeleteSRID & " and GCSID IS NOT NULL;"
             DBComm.CommandText = sql
             DBComm.Connection = conn
             DBReader = DBComm.ExecuteReader()
