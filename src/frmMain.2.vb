@@ -155,12 +155,10 @@ Partial Public Class frmMain
 
         'If the user clicks OK to save, the log file is written to disk.
         If dlgSaveFile.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Dim writeFile As StreamWriter
             ' File.CreateText replaces any existing file of that name. An empty log still produces
             ' an empty file. A file that cannot be written is reported in a message box.
             Try
-                writeFile = File.CreateText(dlgSaveFile.FileName)
-                Using writeFile
+                Using writeFile As StreamWriter = File.CreateText(dlgSaveFile.FileName)
                     writeFile.Write(logFile)
                     ' Disposing the writer at End Using flushes the buffered log text to the file.
                 End Using
