@@ -94,7 +94,7 @@ Partial Public Class frmMain
     My.Forms.AboutBox.Show()
   End Sub
 
-  Private Sub IndexToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles IndexToolStripMenuItem.Click
+  Private Sub mnuHowTo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHowTo.Click
     Help.ShowHelp(Me, HelpProvider1.HelpNamespace)
   End Sub
 

@@ -25,7 +25,7 @@ Partial Class frmMain
         Me.mnuTestParse = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuParse = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuHelp = New System.Windows.Forms.ToolStripMenuItem
-        Me.IndexToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuHowTo = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuAbout = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripContainer = New System.Windows.Forms.ToolStripContainer
         Me.SplitContainer = New System.Windows.Forms.SplitContainer
@@ -41,8 +41,8 @@ Partial Class frmMain
         Me.btnSeperator2 = New System.Windows.Forms.ToolStripSeparator
         Me.btnTestParse = New System.Windows.Forms.ToolStripButton
         Me.btnParse = New System.Windows.Forms.ToolStripButton
-        Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator
-        Me.ToolStripButton1 = New System.Windows.Forms.ToolStripButton
+        Me.btnSeparator3 = New System.Windows.Forms.ToolStripSeparator
+        Me.btnResetDatabase = New System.Windows.Forms.ToolStripButton
         Me.dlgOpenFile = New System.Windows.Forms.OpenFileDialog
         Me.dlgOpenDir = New System.Windows.Forms.FolderBrowserDialog
         Me.dlgPrint = New System.Windows.Forms.PrintDialog
@@ -205,17 +205,17 @@ Partial Class frmMain
         '
         'mnuHelp
         '
-        Me.mnuHelp.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.IndexToolStripMenuItem, Me.mnuAbout})
+        Me.mnuHelp.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuHowTo, Me.mnuAbout})
         Me.mnuHelp.Name = "mnuHelp"
         Me.mnuHelp.Size = New System.Drawing.Size(48, 22)
         Me.mnuHelp.Text = "&Help"
         '
-        'IndexToolStripMenuItem
+        'mnuHowTo
         '
-        Me.IndexToolStripMenuItem.Name = "IndexToolStripMenuItem"
-        Me.IndexToolStripMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F1
-        Me.IndexToolStripMenuItem.Size = New System.Drawing.Size(166, 22)
-        Me.IndexToolStripMenuItem.Text = "How To"
+        Me.mnuHowTo.Name = "mnuHowTo"
+        Me.mnuHowTo.ShortcutKeys = System.Windows.Forms.Keys.F1
+        Me.mnuHowTo.Size = New System.Drawing.Size(166, 22)
+        Me.mnuHowTo.Text = "How To"
         '
         'mnuAbout
         '
@@ -296,7 +296,7 @@ Partial Class frmMain
         'tlsMain
         '
         Me.tlsMain.Dock = System.Windows.Forms.DockStyle.None
-        Me.tlsMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.btnOpen, Me.btnAddFile, Me.btnRemoveFile, Me.btnSeparator1, Me.btnSaveLog, Me.btnPrintLog, Me.btnSeperator2, Me.btnTestParse, Me.btnParse, Me.ToolStripSeparator1, Me.ToolStripButton1})
+        Me.tlsMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.btnOpen, Me.btnAddFile, Me.btnRemoveFile, Me.btnSeparator1, Me.btnSaveLog, Me.btnPrintLog, Me.btnSeperator2, Me.btnTestParse, Me.btnParse, Me.btnSeparator3, Me.btnResetDatabase})
         Me.tlsMain.Location = New System.Drawing.Point(3, 0)
         Me.tlsMain.Name = "tlsMain"
         Me.tlsMain.Size = New System.Drawing.Size(307, 25)
@@ -375,19 +375,19 @@ Partial Class frmMain
         Me.btnParse.Size = New System.Drawing.Size(23, 22)
         Me.btnParse.Text = "Parse"
         '
-        'ToolStripSeparator1
+        'btnSeparator3
         '
-        Me.ToolStripSeparator1.Name = "ToolStripSeparator1"
-        Me.ToolStripSeparator1.Size = New System.Drawing.Size(6, 25)
+        Me.btnSeparator3.Name = "btnSeparator3"
+        Me.btnSeparator3.Size = New System.Drawing.Size(6, 25)
         '
-        'ToolStripButton1
+        'btnResetDatabase
         '
-        Me.ToolStripButton1.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
-        Me.ToolStripButton1.Image = CType(resources.GetObject("ToolStripButton1.Image"), System.Drawing.Image)
-        Me.ToolStripButton1.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ToolStripButton1.Name = "ToolStripButton1"
-        Me.ToolStripButton1.Size = New System.Drawing.Size(116, 22)
-        Me.ToolStripButton1.Text = "Reset Database"
+        Me.btnResetDatabase.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.btnResetDatabase.Image = CType(resources.GetObject("btnResetDatabase.Image"), System.Drawing.Image)
+        Me.btnResetDatabase.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.btnResetDatabase.Name = "btnResetDatabase"
+        Me.btnResetDatabase.Size = New System.Drawing.Size(116, 22)
+        Me.btnResetDatabase.Text = "Reset Database"
         '
         'dlgPrint
         '

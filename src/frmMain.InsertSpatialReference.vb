@@ -712,7 +712,7 @@ Partial Public Class frmMain
     ''' target; a failure, such as the target being open, is shown in a message box. Both files are
     ''' in the folder that |DataDirectory| names, where the other methods read the database.
     ''' </summary>
-    Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click
+    Private Sub btnResetDatabase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnResetDatabase.Click
         Dim dataFolder As String = If(CStr(AppDomain.CurrentDomain.GetData("DataDirectory")), Application.StartupPath)
         Dim rstFiles As String = dataFolder & "\Blank.mdb"
         Dim wewwwww As String = dataFolder & "\MetadataSpatialGDB.mdb"

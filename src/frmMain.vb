@@ -53,9 +53,9 @@ Partial Public Class frmMain
     Friend WithEvents lblStatus As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents printDoc As System.Drawing.Printing.PrintDocument
     Friend WithEvents ProgBar As System.Windows.Forms.ToolStripProgressBar
-    Friend WithEvents ToolStripButton1 As System.Windows.Forms.ToolStripButton
-    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents IndexToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnResetDatabase As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuHowTo As System.Windows.Forms.ToolStripMenuItem
 
 #Region "Global Variables"
 

@@ -136,12 +136,12 @@ Public Class DatabaseTests
             ' Without the blank database the reset cannot copy it, and says so.
             Dim blank As String = Path.Combine(d.DataFolder, "Blank.mdb")
             File.Move(blank, blank & ".away")
-            d.Click("ToolStripButton1_Click")
+            d.Click("btnResetDatabase_Click")
             Assert.Equal(2, d.Messages.Count)
             Assert.Contains("Blank.mdb", d.Messages(1))
             Assert.Equal(1L, d.Query("SELECT COUNT(*) FROM IDGeneral")(0))
             File.Move(blank & ".away", blank)
-            d.Click("ToolStripButton1_Click")
+            d.Click("btnResetDatabase_Click")
             Assert.True(Counts(d).Values.All(Function(n) n = 0))
         End Using
     End Sub

@@ -10,7 +10,7 @@ Public Class HelpTests
             Process.Start("chmod", "+x " & viewer).WaitForExit()
             Environment.SetEnvironmentVariable("MONO_HELP_VIEWER", viewer)
             Try
-                d.Click("IndexToolStripMenuItem_Click")
+                d.Click("mnuHowTo_Click")
                 For i As Integer = 1 To 100
                     If File.Exists(shown) Then Exit For
                     Threading.Thread.Sleep(50)
