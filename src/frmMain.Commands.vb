@@ -188,10 +188,8 @@ Partial Public Class frmMain
                     nodeText = subReader.ReadString()
                     Select Case subReader.Name
                       Case "onlink"
-                        Dim escaped As String = ""
                         If nodeText.Contains("'") Then
-                          escaped = Replace(nodeText, "'", "''")
-                          nodeText = escaped
+                          nodeText = Replace(nodeText, "'", "''")
                         End If
                         OnlineLinkage = nodeText
                     End Select
@@ -208,7 +206,7 @@ Partial Public Class frmMain
       If reader IsNot Nothing Then reader.Close()
       MsgBox(ex.Message)
     End Try
-    exists = FieldExists(OnlineLinkage)
+    exists = OnlineLinkExists(OnlineLinkage)
     If exists Then
       answer = MessageBox.Show("The file already exists, do you want to update the file?", "File Exists!", MessageBoxButtons.YesNo)
       recordexist = True

@@ -17,7 +17,7 @@ Partial Public Class frmMain
 
         Dim index As Integer
         Dim strSQL As String = ""
-        Dim ContactRowid, ThesaurusRowid, CitationRowid, SecurityRowid, AccessConstraintRowid, _
+        Dim ContactRowid, CitationRowid, SecurityRowid, AccessConstraintRowid, _
         GraphicsRowid, SpatialDomainRowid, TimeRowid As Long
         ' A multi-name Dim with As New gives each name its own ArrayList instance, so the five
         ' lists do not share entries.

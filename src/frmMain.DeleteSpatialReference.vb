@@ -253,7 +253,7 @@ Partial Public Class frmMain
     ''' Returns True when at least one SupCitation row has onlineLinkages equal to Online, and False
     ''' when no row matches.
     ''' </summary>
-    Function FieldExists(ByVal Online As String) As Boolean
+    Function OnlineLinkExists(ByVal Online As String) As Boolean
         Dim connString As String
         Dim DBComm As System.Data.OleDb.OleDbCommand
         Dim DBReader As System.Data.IDataReader
@@ -261,7 +261,6 @@ Partial Public Class frmMain
         Dim HasRecords As Boolean
 
         Dim total As Integer = 0
-        Dim nextID As Integer = 0
         'This is the connection string used to connect to the Access database
         connString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=|DataDirectory|\MetadataSpatialGDB.mdb"
 

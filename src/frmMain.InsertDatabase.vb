@@ -132,8 +132,8 @@ Partial Public Class frmMain
     Private Sub ThesaurusKeyword(ByVal keyword As ArrayList, ByVal type As String)
         'ThsaurusiKeyword table creating the record and getting back the primary key
         'LinkIDGeneralIDKeywords For the reference id recnum and theusrusid keywordid and lastly the keywordtype
-        Dim LinkThesaurusID As String
-        LinkThesaurusID = ""
+        Dim LinkKeywordID As String
+        LinkKeywordID = ""
         Dim strSQL As String
         strSQL = ""
         Dim i As Integer
@@ -141,25 +141,25 @@ Partial Public Class frmMain
         Using oleDbConn As New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=|DataDirectory|\MetadataSpatialGDB.mdb")
             Dim reader As IDataReader
             oleDbConn.Open()
-            Dim list As OleDbCommand
+            Dim keywordCommand As OleDbCommand
             For i = 0 To keyword.Count - 1   'Here we need to repeat the loop for each keyword array list and insert the data into the above clause on the repetitive basis for each iteration.
                 Dim strInsert As String
                 strInsert = "INSERT INTO ThesaurusKeyword(Keyword)  VALUES (?)"
 
-                list = New OleDbCommand(strInsert)
-                list.Parameters.AddWithValue("?", keyword(i).ToString)
+                keywordCommand = New OleDbCommand(strInsert)
+                keywordCommand.Parameters.AddWithValue("?", keyword(i).ToString)
                 ' This is a new command on each pass, so the four link parameters never pile up
                 ' across keywords.
                 Dim oleDbCommand As New OleDbCommand
-                list.Connection = oleDbConn
+                keywordCommand.Connection = oleDbConn
                 Try
-                    list.ExecuteNonQuery()
+                    keywordCommand.ExecuteNonQuery()
                 Catch ex As Exception
                     ' A keyword that was not written is not linked.
                     MsgBox(ex.Message)
                     Continue For
                 End Try
-                list.Parameters.Clear()
+                keywordCommand.Parameters.Clear()
 
                 Dim sql3 As String
 
@@ -168,9 +168,9 @@ Partial Public Class frmMain
                 ' gives 42.
                 sql3 = "SELECT MAX(RecordNum) FROM IDGeneral;"
 
-                list.CommandText = sql3
-                list.Connection = oleDbConn
-                reader = list.ExecuteReader()
+                keywordCommand.CommandText = sql3
+                keywordCommand.Connection = oleDbConn
+                reader = keywordCommand.ExecuteReader()
                 If reader.Read Then
                     Dim strq As String = Convert.ToString(reader(0))
                     ' On an empty IDGeneral table Max returns NULL, which converts to "", so
@@ -189,11 +189,11 @@ Partial Public Class frmMain
                 Dim sql2 As String
                 ' The highest KeywordID is taken as the key of the keyword inserted just above.
                 sql2 = "SELECT Max(KeywordID) FROM ThesaurusKeyword;"
-                list.CommandText = sql2
-                list.Connection = oleDbConn
-                reader = list.ExecuteReader()
+                keywordCommand.CommandText = sql2
+                keywordCommand.Connection = oleDbConn
+                reader = keywordCommand.ExecuteReader()
                 'The below line will read into record and find the matching record so that the keyword id is updated.
-                If reader.Read() Then LinkThesaurusID = Convert.ToString(reader(0))
+                If reader.Read() Then LinkKeywordID = Convert.ToString(reader(0))
 
                 reader.Close()
 
@@ -204,18 +204,18 @@ Partial Public Class frmMain
                     strSQL = "INSERT INTO LinkIDGeneralIDKeywords(RecordNum, ThesaurusID, KeywordID, KeywordType)  VALUES (?, ?, ?, ?)"
                     oleDbCommand.Parameters.AddWithValue("?", CStr(recnum))
                     oleDbCommand.Parameters.AddWithValue("?", If(thesauruskey, ""))
-                    oleDbCommand.Parameters.AddWithValue("?", If(LinkThesaurusID, ""))
+                    oleDbCommand.Parameters.AddWithValue("?", If(LinkKeywordID, ""))
                     oleDbCommand.Parameters.AddWithValue("?", If(type, ""))
 
                 Else
                     strSQL = "INSERT INTO LinkIDGeneralIDKeywords(RecordNum, ThesaurusID, KeywordID, KeywordType)  VALUES (?, ?, ?, ?)"
                     oleDbCommand.Parameters.AddWithValue("?", CStr(recnum))
                     oleDbCommand.Parameters.AddWithValue("?", If(placethesaurus, ""))
-                    oleDbCommand.Parameters.AddWithValue("?", If(LinkThesaurusID, ""))
+                    oleDbCommand.Parameters.AddWithValue("?", If(LinkKeywordID, ""))
                     oleDbCommand.Parameters.AddWithValue("?", If(type, ""))
                 End If
 
-                'Here we need to use the LinkThesaurusID variable which was inserted in the SQL string above, for inserting in the keyword table, so that both table can be connected.
+                'Here we need to use the LinkKeywordID variable which was inserted in the SQL string above, for inserting in the keyword table, so that both table can be connected.
 
                 oleDbCommand.CommandText = strSQL
                 oleDbCommand.Connection = oleDbConn
@@ -239,9 +239,6 @@ Partial Public Class frmMain
 
         ' Writes one SupContact row, then links its addresses, phones and e-mails to that row's
         ' ContactID. The contact row is written even when every list is empty.
-        Dim CPPrimary As String
-        CPPrimary = ""
-
         Dim SQL1 As String
         SQL1 = "INSERT INTO SupContact(Contact_Person, Organization, StaffPosition, TDDPhone, FaxNumber, HoursOfService, ContactInstructions)  VALUES (?, ?, ?, ?, ?, ?, ?)"
 

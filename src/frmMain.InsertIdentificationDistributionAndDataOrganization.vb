@@ -48,26 +48,20 @@ Partial Public Class frmMain
         Dim securitysql, timesql, constraintsql, citsql, consql, brsgraphsql As String
         Dim citReadr As IDataReader
         Dim constidkey, securitykey As String  'For ID_GENERAL Table
-        Dim Conci As Integer
         Dim sdomain As String   'For ID_General Table
         ' This local hides the field of the same name. The IDGeneral insert here uses the key read
         ' by the SupTimeSQLCmd case, not the one TimePeriod stores in the field.
         Dim timekey As String 'For ID_General Table
-        Dim isowner As String
-        Dim hastimeperiod, cit As Boolean
+        Dim spatialdomainkey As String
         Dim citationkey As String
 
-
-        hastimeperiod = False
-        cit = False
 
         readCit = ""
         ' A key that is never read keeps the text "null". Since it is written inside quotes, it is
         ' stored as those four letters, not as SQL NULL.
         constidkey = "null"
-        isowner = "null"
+        spatialdomainkey = "null"
         securitykey = "null"
-        Conci = 0
         citationkey = "null"
         DISql = ""
         timekey = "null"
@@ -160,8 +154,6 @@ Partial Public Class frmMain
             Do While enumDESC.MoveNext
                 descitem = enumDESC.Current
                 commd = New OleDbCommand(descitem.Value)
-                hastimeperiod = False
-                cit = False
                 Select Case CStr(descitem.Key)
                     Case "SupSecurityCmd"
                         commd.Connection = connection
@@ -236,7 +228,7 @@ Partial Public Class frmMain
                         citReadr = commd.ExecuteReader
                         commd.Dispose()
                         If citReadr.Read Then
-                            isowner = Convert.ToString(citReadr(0))
+                            spatialdomainkey = Convert.ToString(citReadr(0))
                         End If
                         citReadr.Close()
                     Case "CitationCmd"
@@ -305,7 +297,7 @@ Partial Public Class frmMain
                     SqlText(Information("progress").ToString) & "', '" & _
                     SqlText(Information("update").ToString) & "', '" & _
                     citationkey & "', '" & timekey & "', '" & contactkey & "', '" & _
-                    isowner & "', '" & constidkey & "', '" & _
+                    spatialdomainkey & "', '" & constidkey & "', '" & _
                     securitykey & "', '" & _
                     SqlText(Information("datacred").ToString) & "', '" & _
                     SqlText(Information("native").ToString) & "', '" & _

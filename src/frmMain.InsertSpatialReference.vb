@@ -41,7 +41,6 @@ Partial Public Class frmMain
             Dim EllipseID As Integer
             Dim VertCSKey As Integer
             Dim dr As IDataReader
-            Dim datecursor As String
             Dim cmd As OleDbCommand
 
             MyConnection.Open()
@@ -92,10 +91,9 @@ Partial Public Class frmMain
 			cmd.Parameters.Clear()
 
             'SQL commandString is to find the max ID, which is the record most recently entered
-            Dim sqlString72 As String = "SELECT Max(VertCSID) " & _
+            cmd.CommandText = "SELECT Max(VertCSID) " & _
             "FROM SRVertCS;"
 
-            cmd.CommandText = sqlString72
             cmd.Connection = MyConnection
             dr = cmd.ExecuteReader
 
@@ -136,10 +134,9 @@ Partial Public Class frmMain
                 cmd.Parameters.AddWithValue("?", EncodingKey)
                 cmd.ExecuteNonQuery()
                 cmd.Parameters.Clear()
-                datecursor = "SELECT Max(GCSID) " & _
+                cmd.CommandText = "SELECT Max(GCSID) " & _
                     "FROM SRGCS;"
 
-                cmd.CommandText = datecursor
                 cmd.Connection = MyConnection
                 dr = cmd.ExecuteReader
 
@@ -174,10 +171,9 @@ Partial Public Class frmMain
                 cmd.Parameters.Clear()
 
                 'SQL commandString is to find the max ID, which is the record most recently entered
-                Dim sqlString32 As String = "SELECT Max(SpatialReferenceID) " & _
+                cmd.CommandText = "SELECT Max(SpatialReferenceID) " & _
                 "FROM SRGeneral;"
 
-                cmd.CommandText = sqlString32
                 cmd.Connection = MyConnection
                 dr = cmd.ExecuteReader
 
@@ -714,10 +710,10 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub btnResetDatabase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnResetDatabase.Click
         Dim dataFolder As String = If(CStr(AppDomain.CurrentDomain.GetData("DataDirectory")), Application.StartupPath)
-        Dim rstFiles As String = dataFolder & "\Blank.mdb"
-        Dim wewwwww As String = dataFolder & "\MetadataSpatialGDB.mdb"
+        Dim blankDatabase As String = dataFolder & "\Blank.mdb"
+        Dim workingDatabase As String = dataFolder & "\MetadataSpatialGDB.mdb"
         Try
-            FileCopy(rstFiles, wewwwww)
+            FileCopy(blankDatabase, workingDatabase)
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
