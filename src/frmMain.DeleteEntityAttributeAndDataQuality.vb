@@ -78,7 +78,7 @@ Partial Public Class frmMain
                 ' afterwards would return no rows, and the EnumeratedDomain and RangeDomain rows
                 ' would be left behind.
                 For iLoop = 0 To arrKey.Count - 1
-                    strSQL = "SELECT EnuDomainID FROM LinkAttributeDomain WHERE EA_Attribute_RecordID=" & CLng(arrKey.Item(iLoop).ToString) & " and EnuDomainID IS NOT NULL;"
+                    strSQL = "SELECT EnuDomainID FROM LinkAttributeDomain WHERE EA_Attribute_RecordID=" & arrKey.Item(iLoop) & " and EnuDomainID IS NOT NULL;"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     dr = objComm.ExecuteReader()
@@ -94,7 +94,7 @@ Partial Public Class frmMain
 
                     dr.Close()
 
-                    strSQL = "SELECT RangeDomainID FROM LinkAttributeDomain WHERE EA_Attribute_RecordID=" & CLng(arrKey.Item(iLoop).ToString) & "and RangeDomainID IS NOT NULL;"
+                    strSQL = "SELECT RangeDomainID FROM LinkAttributeDomain WHERE EA_Attribute_RecordID=" & arrKey.Item(iLoop) & "and RangeDomainID IS NOT NULL;"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     dr = objComm.ExecuteReader()
@@ -117,7 +117,7 @@ Partial Public Class frmMain
                 For iLoop = 0 To arrKey.Count - 1
                     ' This removes every LinkEAAttribute row for this attribute record, not only
                     ' the ones under DeleteEAID.
-                    strSQL = "DELETE FROM LinkEAAttribute WHERE EA_Attribute_RecordID=" & CLng(arrKey.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM LinkEAAttribute WHERE EA_Attribute_RecordID=" & arrKey.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     ' Each ExecuteNonQuery commits on its own. If one throws, the rows deleted
@@ -126,13 +126,13 @@ Partial Public Class frmMain
                     objComm.ExecuteNonQuery()
                     objComm.Dispose()
 
-                    strSQL = "DELETE FROM EAAttribute WHERE EA_Attribute_RecordID=" & CLng(arrKey.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM EAAttribute WHERE EA_Attribute_RecordID=" & arrKey.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
                     objComm.Dispose()
 
-                    strSQL = "DELETE FROM LinkAttributeDomain WHERE EA_Attribute_RecordID=" & CLng(arrKey.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM LinkAttributeDomain WHERE EA_Attribute_RecordID=" & arrKey.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
@@ -143,7 +143,7 @@ Partial Public Class frmMain
                 For iLoop = 0 To arrDomain.Count - 1
                     ' The EnumeratedDomain row is removed by its ID alone, so another attribute
                     ' that points at the same EnuDomainID loses it too.
-                    strSQL = "DELETE FROM EnumeratedDomain WHERE EnuDomainID=" & CLng(arrDomain.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM EnumeratedDomain WHERE EnuDomainID=" & arrDomain.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
@@ -153,7 +153,7 @@ Partial Public Class frmMain
             'Delete RangeDomain
             If arrRangeDomain.Count > 0 Then
                 For iLoop = 0 To arrRangeDomain.Count - 1
-                    strSQL = "DELETE FROM RangeDomain WHERE RangeDomainID=" & CLng(arrRangeDomain.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM RangeDomain WHERE RangeDomainID=" & arrRangeDomain.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
@@ -165,13 +165,13 @@ Partial Public Class frmMain
                 For iLoop = 0 To arrEntityRecord.Count - 1
                     ' The link row goes before the EAEntity row it points to, the same order used
                     ' for attributes.
-                    strSQL = "DELETE FROM LinkEAEntity WHERE EA_Entity_RecordID=" & CLng(arrEntityRecord.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM LinkEAEntity WHERE EA_Entity_RecordID=" & arrEntityRecord.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
                     objComm.Dispose()
 
-                    strSQL = "DELETE FROM EAEntity WHERE EA_Entity_RecordID=" & CLng(arrEntityRecord.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM EAEntity WHERE EA_Entity_RecordID=" & arrEntityRecord.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
@@ -262,7 +262,7 @@ Partial Public Class frmMain
                 For iLoop = 0 To arrKey.Count - 1
 
                     'Collect Citation ID
-                    strSQL = "SELECT CitationID FROM DQSourceInfo WHERE SourceInfo_RecordID=" & CLng(arrKey.Item(iLoop).ToString) & ";"
+                    strSQL = "SELECT CitationID FROM DQSourceInfo WHERE SourceInfo_RecordID=" & arrKey.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     dr = objComm.ExecuteReader()
@@ -280,7 +280,7 @@ Partial Public Class frmMain
                     dr.Close()
 
                     'Collect Time Period key
-                    strSQL = "SELECT TimePeriodID FROM DQSourceInfo WHERE SourceInfo_RecordID=" & CLng(arrKey.Item(iLoop).ToString) & ";"
+                    strSQL = "SELECT TimePeriodID FROM DQSourceInfo WHERE SourceInfo_RecordID=" & arrKey.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     dr = objComm.ExecuteReader()
@@ -300,7 +300,7 @@ Partial Public Class frmMain
             'Collect ContactID from DQProcesses to find the contact in SupContact
             If arrProcessKey.Count > 0 Then
                 For iLoop = 0 To arrProcessKey.Count - 1
-                    strSQL = "SELECT ContactID FROM DQProcesses WHERE ProcessID=" & CLng(arrProcessKey.Item(iLoop).ToString) & " and ContactID IS NOT NULL;"
+                    strSQL = "SELECT ContactID FROM DQProcesses WHERE ProcessID=" & arrProcessKey.Item(iLoop) & " and ContactID IS NOT NULL;"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     dr = objComm.ExecuteReader()
@@ -321,7 +321,7 @@ Partial Public Class frmMain
                 For iLoop = 0 To arrContact.Count - 1
                     ' Address, email and phone IDs are collected by ContactID before SupContact is
                     ' deleted. The link rows are later deleted by these IDs, not by ContactID.
-                    strSQL = "SELECT AddressID FROM LinkContactAddress WHERE ContactID=" & CLng(arrContact.Item(iLoop).ToString) & " and AddressID IS NOT NULL;"
+                    strSQL = "SELECT AddressID FROM LinkContactAddress WHERE ContactID=" & arrContact.Item(iLoop) & " and AddressID IS NOT NULL;"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     dr = objComm.ExecuteReader()
@@ -336,7 +336,7 @@ Partial Public Class frmMain
                     dr.Close()
 
                     'Collect Email using ContactID
-                    strSQL = "SELECT Email_ID FROM LinkContactEmail WHERE ContactID=" & CLng(arrContact.Item(iLoop).ToString) & " and Email_ID IS NOT NULL;"
+                    strSQL = "SELECT Email_ID FROM LinkContactEmail WHERE ContactID=" & arrContact.Item(iLoop) & " and Email_ID IS NOT NULL;"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     dr = objComm.ExecuteReader()
@@ -350,7 +350,7 @@ Partial Public Class frmMain
                     End While
                     dr.Close()
                     'Collect Phone using ContactID
-                    strSQL = "SELECT PhoneID FROM LinkContactPhone WHERE ContactID=" & CLng(arrContact.Item(iLoop).ToString) & "and PhoneID IS NOT NULL;"
+                    strSQL = "SELECT PhoneID FROM LinkContactPhone WHERE ContactID=" & arrContact.Item(iLoop) & "and PhoneID IS NOT NULL;"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     dr = objComm.ExecuteReader()
@@ -379,12 +379,12 @@ Partial Public Class frmMain
             'Delete SourceInfo part first, then search citationID, Delete Citation part
             If arrKey.Count > 0 Then
                 For iLoop = 0 To arrKey.Count - 1
-                    strSQL = "DELETE FROM LinkDQGeneralSource WHERE SourceInfo_RecordID=" & CLng(arrKey.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM LinkDQGeneralSource WHERE SourceInfo_RecordID=" & arrKey.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
                     objComm.Dispose()
-                    strSQL = "DELETE FROM DQSourceInfo WHERE SourceInfo_RecordID=" & CLng(arrKey.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM DQSourceInfo WHERE SourceInfo_RecordID=" & arrKey.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
@@ -399,7 +399,7 @@ Partial Public Class frmMain
                     ' Each CitationID collected from the deleted sources is removed from
                     ' SupCitation. A NULL CitationID was skipped during collection, so no DELETE
                     ' runs for it.
-                    strSQL = "DELETE FROM SupCitation WHERE CitationID=" & CLng(arrCitationKey.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM SupCitation WHERE CitationID=" & arrCitationKey.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
@@ -412,7 +412,7 @@ Partial Public Class frmMain
                 For iLoop = 0 To arrTimeKey.Count - 1
                     ' TimePeriodID values come from the same DQSourceInfo rows as the citations.
                     ' NULL values were skipped during collection.
-                    strSQL = "DELETE FROM SupTimePeriod WHERE TimePeriodID=" & CLng(arrTimeKey.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM SupTimePeriod WHERE TimePeriodID=" & arrTimeKey.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
@@ -425,13 +425,13 @@ Partial Public Class frmMain
                 For iLoop = 0 To arrProcessKey.Count - 1
                     ' The link row is removed before the DQProcesses row, so no link is left
                     ' pointing at a missing process.
-                    strSQL = "DELETE FROM LinkDQGeneralProcesses WHERE ProcessID=" & CLng(arrProcessKey.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM LinkDQGeneralProcesses WHERE ProcessID=" & arrProcessKey.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
                     objComm.Dispose()
 
-                    strSQL = "DELETE FROM DQProcesses WHERE ProcessID=" & CLng(arrProcessKey.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM DQProcesses WHERE ProcessID=" & arrProcessKey.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
@@ -447,7 +447,7 @@ Partial Public Class frmMain
                     ' SupContact rows go after the processes that reference them. Their address,
                     ' phone and email IDs were captured earlier, so the link rows can still be
                     ' found.
-                    strSQL = "DELETE FROM SupContact WHERE ContactID=" & CLng(arrContact.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM SupContact WHERE ContactID=" & arrContact.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
@@ -459,7 +459,7 @@ Partial Public Class frmMain
                 For iLoop = 0 To arrAddress.Count - 1
                     ' This removes every link row with this AddressID, including rows that tie the
                     ' address to a contact other than the ones collected here.
-                    strSQL = "DELETE FROM LinkContactAddress WHERE AddressID=" & CLng(arrAddress.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM LinkContactAddress WHERE AddressID=" & arrAddress.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
@@ -471,7 +471,7 @@ Partial Public Class frmMain
                 For iLoop = 0 To arrPhone.Count - 1
                     ' This removes every link row with this PhoneID, whatever contact it belongs
                     ' to.
-                    strSQL = "DELETE FROM LinkContactPhone WHERE PhoneID=" & CLng(arrPhone.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM LinkContactPhone WHERE PhoneID=" & arrPhone.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()
@@ -483,7 +483,7 @@ Partial Public Class frmMain
                 For iLoop = 0 To arrEmail.Count - 1
                     ' This removes every link row with this Email_ID, whatever contact it belongs
                     ' to.
-                    strSQL = "DELETE FROM LinkContactEmail WHERE Email_ID=" & CLng(arrEmail.Item(iLoop).ToString) & ";"
+                    strSQL = "DELETE FROM LinkContactEmail WHERE Email_ID=" & arrEmail.Item(iLoop) & ";"
                     objComm.CommandText = strSQL
                     objComm.Connection = objConn
                     objComm.ExecuteNonQuery()

@@ -273,9 +273,7 @@ Partial Public Class frmMain
             'delete all the theasurus
             If ThesaurusList.Count > 0 Then
                 For index = 0 To ThesaurusList.Count - 1
-                    ' The ID stored in the list is an Int64. ToString and CType bring it back to
-                    ' Long for the SQL text.
-                    strSQL = "DELETE FROM LinkThesaurus WHERE ThesaurusID=" & CType(ThesaurusList(index).ToString, Long) & ";"
+                    strSQL = "DELETE FROM LinkThesaurus WHERE ThesaurusID=" & ThesaurusList(index) & ";"
                     cmd.CommandText = strSQL
                     cmd.Connection = cn
                     cmd.ExecuteNonQuery()
@@ -285,7 +283,7 @@ Partial Public Class frmMain
             'delete all the keywords
             If KeywordList.Count > 0 Then
                 For index = 0 To KeywordList.Count - 1
-                    strSQL = "DELETE FROM ThesaurusKeyword WHERE KeywordID=" & CType(KeywordList(index).ToString, Long) & ";"
+                    strSQL = "DELETE FROM ThesaurusKeyword WHERE KeywordID=" & KeywordList(index) & ";"
                     cmd.CommandText = strSQL
                     cmd.Connection = cn
                     cmd.ExecuteNonQuery()
@@ -295,7 +293,7 @@ Partial Public Class frmMain
             'delete all the keywords
             If KeywordList.Count > 0 Then
                 For index = 0 To KeywordList.Count - 1
-                    strSQL = "DELETE FROM LinkIDGeneralIDKeywords WHERE RecordNum=" & DeleteRecordnum & " and keywordID=" & CType(KeywordList(index).ToString, Long) & ";"
+                    strSQL = "DELETE FROM LinkIDGeneralIDKeywords WHERE RecordNum=" & DeleteRecordnum & " and keywordID=" & KeywordList(index) & ";"
                     cmd.CommandText = strSQL
                     cmd.Connection = cn
                     cmd.ExecuteNonQuery()
@@ -358,7 +356,7 @@ Partial Public Class frmMain
             'delete address from LinkContactAddress table
             If AddressList.Count > 0 Then
                 For index = 0 To AddressList.Count - 1
-                    strSQL = "DELETE FROM LinkContactAddress WHERE AddressID=" & CType(AddressList(index).ToString, Long) & ";"
+                    strSQL = "DELETE FROM LinkContactAddress WHERE AddressID=" & AddressList(index) & ";"
                     cmd.CommandText = strSQL
                     cmd.Connection = cn
                     cmd.ExecuteNonQuery()
@@ -368,7 +366,7 @@ Partial Public Class frmMain
             'Delete phone from LinkContactPhone table
             If PhoneList.Count > 0 Then
                 For index = 0 To PhoneList.Count - 1
-                    strSQL = "DELETE FROM LinkContactPhone WHERE PhoneID=" & CType(PhoneList(index).ToString, Long) & ";"
+                    strSQL = "DELETE FROM LinkContactPhone WHERE PhoneID=" & PhoneList(index) & ";"
                     cmd.CommandText = strSQL
                     cmd.Connection = cn
                     cmd.ExecuteNonQuery()
@@ -378,7 +376,7 @@ Partial Public Class frmMain
             'Delete Email from LinkContactEmail table
             If EmailList.Count > 0 Then
                 For index = 0 To EmailList.Count - 1
-                    strSQL = "DELETE FROM LinkContactEmail WHERE Email_ID=" & CType(EmailList(index).ToString, Long) & ";"
+                    strSQL = "DELETE FROM LinkContactEmail WHERE Email_ID=" & EmailList(index) & ";"
                     cmd.CommandText = strSQL
                     cmd.Connection = cn
                     cmd.ExecuteNonQuery()

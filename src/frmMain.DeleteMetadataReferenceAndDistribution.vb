@@ -136,7 +136,7 @@ Partial Public Class frmMain
                     ' Rows are matched by AddressID, not ContactID. Any other contact linked to
                     ' the same address loses that link too. The same applies to phones and e-mails
                     ' below.
-                    sSQL = "DELETE FROM LinkContactAddress WHERE AddressID=" & CLng(linkAddress(X).ToString()) & ";"
+                    sSQL = "DELETE FROM LinkContactAddress WHERE AddressID=" & linkAddress(X) & ";"
                     SelectMRExtCmd.CommandText = sSQL
                     SelectMRExtCmd.Connection = MRconn
                     SelectMRExtCmd.ExecuteNonQuery()
@@ -145,7 +145,7 @@ Partial Public Class frmMain
             End If
             If linkphone.Count > 0 Then
                 For X = 0 To (linkphone.Count - 1)
-                    sSQL = "DELETE FROM LinkContactPhone WHERE PhoneID=" & CLng(linkphone(X).ToString()) & ";"
+                    sSQL = "DELETE FROM LinkContactPhone WHERE PhoneID=" & linkphone(X) & ";"
                     SelectMRExtCmd.CommandText = sSQL
                     SelectMRExtCmd.Connection = MRconn
                     SelectMRExtCmd.ExecuteNonQuery()
@@ -154,7 +154,7 @@ Partial Public Class frmMain
             End If
             If linkemail.Count > 0 Then
                 For X = 0 To (linkemail.Count - 1)
-                    sSQL = "DELETE FROM LinkContactEmail WHERE Email_ID=" & CLng(linkemail(X).ToString()) & ";"
+                    sSQL = "DELETE FROM LinkContactEmail WHERE Email_ID=" & linkemail(X) & ";"
                     SelectMRExtCmd.CommandText = sSQL
                     SelectMRExtCmd.Connection = MRconn
                     SelectMRExtCmd.ExecuteNonQuery()
@@ -165,7 +165,7 @@ Partial Public Class frmMain
             ' this order when adding tables.
             If linkMRext.Count > 0 Then
                 For X = 0 To (linkMRext.Count - 1)
-                    sSQL = "DELETE FROM LinkMRExtensions WHERE MR_Extensions_RecordID=" & CLng(linkMRext(X).ToString()) & ";"
+                    sSQL = "DELETE FROM LinkMRExtensions WHERE MR_Extensions_RecordID=" & linkMRext(X) & ";"
                     SelectMRExtCmd.CommandText = sSQL
                     SelectMRExtCmd.Connection = MRconn
                     SelectMRExtCmd.ExecuteNonQuery()
@@ -180,7 +180,7 @@ Partial Public Class frmMain
             SelectMRExtCmd.Dispose()
             If linkMRext.Count > 0 Then
                 For X = 0 To (linkMRext.Count - 1)
-                    sSQL = "DELETE FROM MRExtensions WHERE MR_Extensions_RecordID=" & CLng(linkMRext(X).ToString()) & ";"
+                    sSQL = "DELETE FROM MRExtensions WHERE MR_Extensions_RecordID=" & linkMRext(X) & ";"
                     SelectMRExtCmd.CommandText = sSQL
                     SelectMRExtCmd.Connection = MRconn
                     SelectMRExtCmd.ExecuteNonQuery()
@@ -288,7 +288,7 @@ Partial Public Class frmMain
                 For X = 0 To (contactIDs.Count - 1)
                     ' When two contacts share an address, phone or e-mail, its ID is added twice.
                     ' The second delete then affects zero rows.
-                    sSQL = "SELECT AddressID FROM LinkContactAddress WHERE ContactID=" & CLng(contactIDs(X).ToString()) & " and AddressID IS NOT NULL;"
+                    sSQL = "SELECT AddressID FROM LinkContactAddress WHERE ContactID=" & contactIDs(X) & " and AddressID IS NOT NULL;"
                     SelectDICmd.CommandText = sSQL
                     SelectDICmd.Connection = DIconn
                     SelectDIReader = SelectDICmd.ExecuteReader
@@ -299,7 +299,7 @@ Partial Public Class frmMain
                         End If
                     End While
                     SelectDIReader.Close()
-                    sSQL = "SELECT Email_ID FROM LinkContactEmail WHERE ContactID=" & CLng(contactIDs(X).ToString()) & " and Email_ID IS NOT NULL;"
+                    sSQL = "SELECT Email_ID FROM LinkContactEmail WHERE ContactID=" & contactIDs(X) & " and Email_ID IS NOT NULL;"
                     SelectDICmd.CommandText = sSQL
                     SelectDICmd.Connection = DIconn
                     SelectDIReader = SelectDICmd.ExecuteReader
@@ -310,7 +310,7 @@ Partial Public Class frmMain
                         End If
                     End While
                     SelectDIReader.Close()
-                    sSQL = "SELECT PhoneID FROM LinkContactPhone WHERE ContactID=" & CLng(contactIDs(X).ToString()) & " and PhoneID IS NOT NULL;"
+                    sSQL = "SELECT PhoneID FROM LinkContactPhone WHERE ContactID=" & contactIDs(X) & " and PhoneID IS NOT NULL;"
                     SelectDICmd.CommandText = sSQL
                     SelectDICmd.Connection = DIconn
                     SelectDIReader = SelectDICmd.ExecuteReader
@@ -362,14 +362,14 @@ Partial Public Class frmMain
                 For X = 0 To (contactIDs.Count - 1)
                     ' Rows are matched by ContactID alone, so this contact's links to other
                     ' distribution records are removed as well.
-                    sSQL = "DELETE FROM LinkTableDIContact WHERE ContactID=" & CLng(contactIDs(X).ToString()) & ";"
+                    sSQL = "DELETE FROM LinkTableDIContact WHERE ContactID=" & contactIDs(X) & ";"
                     SelectDICmd.CommandText = sSQL
                     SelectDICmd.Connection = DIconn
                     SelectDICmd.ExecuteNonQuery()
                     SelectDICmd.Dispose()
                     ' Only the SupContact row goes here. The address, phone and e-mail rows are
                     ' not deleted; only their link rows are removed below.
-                    sSQL = "DELETE FROM SupContact WHERE ContactID=" & CLng(contactIDs(X).ToString()) & ";"
+                    sSQL = "DELETE FROM SupContact WHERE ContactID=" & contactIDs(X) & ";"
                     SelectDICmd.CommandText = sSQL
                     SelectDICmd.Connection = DIconn
                     SelectDICmd.ExecuteNonQuery()
@@ -378,7 +378,7 @@ Partial Public Class frmMain
             End If
             If linkAddress.Count > 0 Then
                 For X = 0 To (linkAddress.Count - 1)
-                    sSQL = "DELETE FROM LinkContactAddress WHERE AddressID=" & CLng(linkAddress(X).ToString()) & ";"
+                    sSQL = "DELETE FROM LinkContactAddress WHERE AddressID=" & linkAddress(X) & ";"
                     SelectDICmd.CommandText = sSQL
                     SelectDICmd.Connection = DIconn
                     SelectDICmd.ExecuteNonQuery()
@@ -387,7 +387,7 @@ Partial Public Class frmMain
             End If
             If linkphone.Count > 0 Then
                 For X = 0 To (linkphone.Count - 1)
-                    sSQL = "DELETE FROM LinkContactPhone WHERE PhoneID=" & CLng(linkphone(X).ToString()) & ";"
+                    sSQL = "DELETE FROM LinkContactPhone WHERE PhoneID=" & linkphone(X) & ";"
                     SelectDICmd.CommandText = sSQL
                     SelectDICmd.Connection = DIconn
                     SelectDICmd.ExecuteNonQuery()
@@ -396,7 +396,7 @@ Partial Public Class frmMain
             End If
             If linkemail.Count > 0 Then
                 For X = 0 To (linkemail.Count - 1)
-                    sSQL = "DELETE FROM LinkContactEmail WHERE Email_ID=" & CLng(linkemail(X).ToString()) & ";"
+                    sSQL = "DELETE FROM LinkContactEmail WHERE Email_ID=" & linkemail(X) & ";"
                     SelectDICmd.CommandText = sSQL
                     SelectDICmd.Connection = DIconn
                     SelectDICmd.ExecuteNonQuery()
