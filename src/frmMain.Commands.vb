@@ -7,12 +7,6 @@ Imports System.Data.SqlClient
 Partial Public Class frmMain
   Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-#End Region
-
-  'Declare global object
-
 #Region " Print Functionality "
 
   Private Sub Print_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles printDoc.PrintPage

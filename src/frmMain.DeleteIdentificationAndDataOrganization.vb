@@ -4,10 +4,6 @@ Imports System.Xml.Schema
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-#Region "Decalration of Variables"
-
-#End Region
-
 #Region "Delete Metadata Functions"
     ''*****************************************************************************
     ''* Description: Delete record(s) associated with selected RecordNum. 

@@ -2,11 +2,7 @@ Imports System.Data.OleDb
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    '---Declare Array---
-
-    '---Hash Tables---
-
-#Region "Sub 2 - Databinding and dumping data to database"
+#Region "Databinding and dumping data to database"
     '======================================================================
     'AddToDatabase()
     'Inserts data into the database from this form point
@@ -14,7 +10,7 @@ Partial Public Class frmMain
         Call InsertDatabase()
     End Sub
 #End Region
-#Region "Sub 1Print the hash table to the preview tab"
+#Region "Print the hash table to the preview tab"
     Private Sub PrintHash()
         Dim linkHash As DictionaryEntry
         'to preview tab we need to clear the previous results
@@ -100,7 +96,7 @@ Partial Public Class frmMain
             End Try
             oleDbCommand.Parameters.Clear()
 
-            '----извлич значение поля ThesaurusID последней записи и присвоение переменным---
+            '----read the ThesaurusID of the last record into the variables---
             Dim sql2 As String
             ' The highest ThesaurusID is taken as the key of the row just inserted.
             sql2 = "SELECT Max(ThesaurusID) FROM LinkThesaurus;"
@@ -185,7 +181,7 @@ Partial Public Class frmMain
                 reader.Close()
 
 
-                '----извлич значение поля KeywordID последней записи и присвоение переменным---
+                '----read the KeywordID of the last record into the variables---
                 Dim sql2 As String
                 ' The highest KeywordID is taken as the key of the keyword inserted just above.
                 sql2 = "SELECT Max(KeywordID) FROM ThesaurusKeyword;"
@@ -245,7 +241,7 @@ Partial Public Class frmMain
         Using oleDbConn As New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=|DataDirectory|\MetadataSpatialGDB.mdb")
 
             oleDbConn.Open()
-            '----это будет вводить данные в БД---
+            '----this enters the data into the database---
             Dim oleDbCommand As New OleDbCommand(SQL1)
             oleDbCommand.Parameters.AddWithValue("?", If(IContactPerson, ""))
             oleDbCommand.Parameters.AddWithValue("?", If(IOrganization, ""))
@@ -266,7 +262,7 @@ Partial Public Class frmMain
             End Try
             oleDbCommand.Parameters.Clear()
 
-            '----извлич значение поля ContactID последней записи и присвоение переменным---
+            '----read the ContactID of the last record into the variables---
             Dim sql2 As String
             ' The highest ContactID is taken as the key of the contact just inserted. Every child
             ' row below uses it.

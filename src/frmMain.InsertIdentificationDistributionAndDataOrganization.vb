@@ -5,29 +5,6 @@ Imports System.Data.OleDb
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    'DECLARE GLOBAL FOR ID_GENERAL TABLE
-    'DECLARE GLOBAL FOR ID_GENERAL TABLE
-
-    'DECLARE GLOBAL FOR DI_GENERAL
-    'DECLARE GLOBAL FOR DI_GENERAL
-
-    'DECLARE GLOBAL FOR LinkIDOnlineOptionDIDigitalLocation
-    'DECLARE GLOBAL FOR LinkIDOnlineOptionDIDigitalLocation
-
-    'Declare global for EA
-
-    'Declare global for EA
-
-    'Declare for Reference
-    'Declare for Reference
-
-    'DECLARE COLLECTION FOR CONTACT INFO
-    'DECLARE COLLECTION FOR CONTACT INFO
-
-    'DECLARE COLLECTION FOR ID_GENERAL
-
-    'DECLARE COLLECTION FOR ID_GENERAL 
-
     Private Function SqlText(ByVal value As String) As String
         ' Doubling each single quote lets a value sit inside a '...' literal, so O'Neil becomes
         ' O''Neil. Nothing is returned unchanged and joins the SQL as an empty string.

@@ -7,9 +7,6 @@ Imports System.Diagnostics
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-#Region "Form level constants, variables, and methods"
-#End Region
-
 #Region "SR Tables"
 
 #Region "General SR Table"
