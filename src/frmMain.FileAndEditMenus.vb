@@ -88,7 +88,7 @@ Partial Public Class frmMain
             If dlgOpenDir.ShowDialog = Windows.Forms.DialogResult.OK Then
 
                 'Gets the path name from the browse dialog boxes.  
-                folderPath = dlgOpenDir.SelectedPath.ToString
+                folderPath = dlgOpenDir.SelectedPath
 
                 'Filters the directory for files with an XML extention.
                 fileName = Dir(folderPath & "\*.xml")
@@ -228,10 +228,10 @@ Partial Public Class frmMain
 
                 'Check to see if the XML file has already been opened.  It will
                 'not add the same file twice but simply log it in the log file.
-                If lstXMLFiles.Items.IndexOf(dlgOpenFile.FileName.ToString) = -1 Then
+                If lstXMLFiles.Items.IndexOf(dlgOpenFile.FileName) = -1 Then
 
                     'Adds the XML file to the list box.
-                    lstXMLFiles.Items.Add(dlgOpenFile.FileName.ToString)
+                    lstXMLFiles.Items.Add(dlgOpenFile.FileName)
 
                 Else
 
@@ -241,7 +241,7 @@ Partial Public Class frmMain
                     MsgBox("This file is already added!")
                     ' The entry uses the same timestamp and spacing as the folder scan, so both
                     ' kinds of skipped file read the same way in the log.
-                    Me.logFile = logFile & Now & " - " & dlgOpenFile.FileName.ToString & " was not added because it already exists in the list." & vbCrLf & vbCrLf
+                    Me.logFile = logFile & Now & " - " & dlgOpenFile.FileName & " was not added because it already exists in the list." & vbCrLf & vbCrLf
 
                 End If
 
