@@ -21,9 +21,9 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub ID_General()
         'Insert Data Into Tables
-        Dim readCit, DISql As String
+        Dim strSQL As String
         Dim securitysql, timesql, constraintsql, citsql, consql, brsgraphsql As String
-        Dim citReadr As IDataReader
+        Dim keyReader As IDataReader
         Dim constidkey, securitykey As String  'For ID_GENERAL Table
         Dim sdomain As String   'For ID_General Table
         ' This local hides the field of the same name. The IDGeneral insert here uses the key read
@@ -33,14 +33,13 @@ Partial Public Class frmMain
         Dim citationkey As String
 
 
-        readCit = ""
+        strSQL = ""
         ' A key that is never read keeps the text "null". Since it is written inside quotes, it is
         ' stored as those four letters, not as SQL NULL.
         constidkey = "null"
         spatialdomainkey = "null"
         securitykey = "null"
         citationkey = "null"
-        DISql = ""
         timekey = "null"
 
         ' Every key read from Information must be present. A missing key returns Nothing, and
@@ -145,18 +144,18 @@ Partial Public Class frmMain
                         ' The new row's key is taken as the largest key in the table. That holds
                         ' only while no other writer inserts into this table between the insert
                         ' and this select.
-                        readCit = "SELECT Max(SecurityID) FROM SupSecurity;"
-                        commd.CommandText = readCit
+                        strSQL = "SELECT Max(SecurityID) FROM SupSecurity;"
+                        commd.CommandText = strSQL
                         commd.Connection = connection
-                        citReadr = commd.ExecuteReader
+                        keyReader = commd.ExecuteReader
                         commd.Dispose()
-                        If citReadr.Read Then
+                        If keyReader.Read Then
                             ' An aggregate always returns one row, so Read is true even on an
                             ' empty table. Max then yields DBNull, which Convert.ToString turns
                             ' into an empty string.
-                            securitykey = Convert.ToString(citReadr(0))
+                            securitykey = Convert.ToString(keyReader(0))
                         End If
-                        citReadr.Close()
+                        keyReader.Close()
                     Case "ConstraintCmd"
                         commd.Connection = connection
                         Try
@@ -165,15 +164,15 @@ Partial Public Class frmMain
                             MsgBox(ex.Message)
                             Continue Do
                         End Try
-                        readCit = "SELECT Max(AccessUseConstraintID) FROM SupAccessConstraints;"
-                        commd.CommandText = readCit
+                        strSQL = "SELECT Max(AccessUseConstraintID) FROM SupAccessConstraints;"
+                        commd.CommandText = strSQL
                         commd.Connection = connection
-                        citReadr = commd.ExecuteReader
+                        keyReader = commd.ExecuteReader
                         commd.Dispose()
-                        If citReadr.Read Then
-                            constidkey = Convert.ToString(citReadr(0))
+                        If keyReader.Read Then
+                            constidkey = Convert.ToString(keyReader(0))
                         End If
-                        citReadr.Close()
+                        keyReader.Close()
                     Case "SupTimeSQLCmd"
                         commd.Connection = connection
                         Try
@@ -182,15 +181,15 @@ Partial Public Class frmMain
                             MsgBox(ex.Message)
                             Continue Do
                         End Try
-                        readCit = "SELECT Max(TimePeriodID) FROM SupTimePeriod;"
-                        commd.CommandText = readCit
+                        strSQL = "SELECT Max(TimePeriodID) FROM SupTimePeriod;"
+                        commd.CommandText = strSQL
                         commd.Connection = connection
-                        citReadr = commd.ExecuteReader
+                        keyReader = commd.ExecuteReader
                         commd.Dispose()
-                        If citReadr.Read Then
-                            timekey = Convert.ToString(citReadr(0))
+                        If keyReader.Read Then
+                            timekey = Convert.ToString(keyReader(0))
                         End If
-                        citReadr.Close()
+                        keyReader.Close()
                     Case "SpatialInfoCmd"
                         commd.Connection = connection
                         Try
@@ -199,15 +198,15 @@ Partial Public Class frmMain
                             MsgBox(ex.Message)
                             Continue Do
                         End Try
-                        readCit = "SELECT Max(SpatialDomainID) FROM IDSpatialDomain;"
-                        commd.CommandText = readCit
+                        strSQL = "SELECT Max(SpatialDomainID) FROM IDSpatialDomain;"
+                        commd.CommandText = strSQL
                         commd.Connection = connection
-                        citReadr = commd.ExecuteReader
+                        keyReader = commd.ExecuteReader
                         commd.Dispose()
-                        If citReadr.Read Then
-                            spatialdomainkey = Convert.ToString(citReadr(0))
+                        If keyReader.Read Then
+                            spatialdomainkey = Convert.ToString(keyReader(0))
                         End If
-                        citReadr.Close()
+                        keyReader.Close()
                     Case "CitationCmd"
                         commd.Connection = connection
                         Try
@@ -216,15 +215,15 @@ Partial Public Class frmMain
                             MsgBox(ex.Message)
                             Continue Do
                         End Try
-                        readCit = "SELECT Max(CitationID) FROM SupCitation;"
-                        commd.CommandText = readCit
+                        strSQL = "SELECT Max(CitationID) FROM SupCitation;"
+                        commd.CommandText = strSQL
                         commd.Connection = connection
-                        citReadr = commd.ExecuteReader
+                        keyReader = commd.ExecuteReader
                         commd.Dispose()
-                        If citReadr.Read Then
-                            citationkey = Convert.ToString(citReadr(0))
+                        If keyReader.Read Then
+                            citationkey = Convert.ToString(keyReader(0))
                         End If
-                        citReadr.Close()
+                        keyReader.Close()
                     Case "IDBrsGraphSQLCmd"
                         commd.Connection = connection
                         Try
@@ -233,19 +232,19 @@ Partial Public Class frmMain
                             MsgBox(ex.Message)
                             Continue Do
                         End Try
-                        readCit = "SELECT Max(GraphicID) FROM IDBrowseGraphic;"
-                        commd.CommandText = readCit
+                        strSQL = "SELECT Max(GraphicID) FROM IDBrowseGraphic;"
+                        commd.CommandText = strSQL
                         commd.Connection = connection
-                        citReadr = commd.ExecuteReader
+                        keyReader = commd.ExecuteReader
                         commd.Dispose()
-                        If citReadr.Read Then
-                            graphickey = Convert.ToString(citReadr(0))
+                        If keyReader.Read Then
+                            graphickey = Convert.ToString(keyReader(0))
                         End If
-                        citReadr.Close()
+                        keyReader.Close()
                         ' The link row pairs the recnum field, which this method does not set,
                         ' with the graphic key just read.
-                        readCit = "INSERT INTO LinkIDGeneralIDBrowseGraphic(RecordNum, GraphicID)  VALUES ('" & recnum & "', '" & graphickey & "')"
-                        commd.CommandText = readCit
+                        strSQL = "INSERT INTO LinkIDGeneralIDBrowseGraphic(RecordNum, GraphicID)  VALUES ('" & recnum & "', '" & graphickey & "')"
+                        commd.CommandText = strSQL
                         commd.Connection = connection
                         commd.ExecuteNonQuery()
                     Case "ContactInfo"
@@ -262,7 +261,7 @@ Partial Public Class frmMain
             ' and contactkey are fields that this method never sets. DO_General and DI_General
             ' must run first for DOKey and distributionkey to hold the new keys. A String field
             ' still unset joins the text as an empty string.
-            readCit = "INSERT INTO IDGeneral (" & _
+            strSQL = "INSERT INTO IDGeneral (" & _
                    "ID_General_RecordID, Abstract, Purpose, Supplemental, Progress, " & _
                     "UpdateFrequency, CitationID, TimePeriodID, ContactID, SpatialDomainID, AccessUseConstraintID, " & _
                     "SecurityID, DataSetCredit, Native_Data_Env, DQ_General_RecordID, DataOrganizationID, " & _
@@ -280,7 +279,7 @@ Partial Public Class frmMain
                     SqlText(Information("native").ToString) & "', '" & _
                     DQGeneralRecordID & "', '" & _
                     DOKey & "', '" & Referencekey & "', '" & EAKey & "', '" & distributionkey & "', '" & MetadataReference & "')"
-            command.CommandText = readCit
+            command.CommandText = strSQL
             command.Connection = connection
             ' These inserts are not wrapped in a transaction. If one throws, the rows already
             ' written stay, and Finally only releases the connection.
@@ -305,7 +304,7 @@ Partial Public Class frmMain
     Private Sub DI_General()
 
         Dim DISql As String
-        Dim citReadr As IDataReader
+        Dim keyReader As IDataReader
         Dim distitsql As String
 
 
@@ -356,13 +355,13 @@ Partial Public Class frmMain
                         DISql = "SELECT Max(OnlineOptionID) From DIOnlineOption;"
                         commd.CommandText = DISql
                         commd.Connection = connection
-                        citReadr = commd.ExecuteReader
+                        keyReader = commd.ExecuteReader
                         commd.Dispose()
 
-                        If citReadr.Read Then
-                            onlineidkey = Convert.ToString(citReadr(0))
+                        If keyReader.Read Then
+                            onlineidkey = Convert.ToString(keyReader(0))
                         End If
-                        citReadr.Close()
+                        keyReader.Close()
                     Case "DIOffline"
                         commd.Connection = connection
                         Try
@@ -374,12 +373,12 @@ Partial Public Class frmMain
                         DISql = "SELECT Max(OfflineOptionID) From DIOfflineOption;"
                         commd.CommandText = DISql
                         commd.Connection = connection
-                        citReadr = commd.ExecuteReader
+                        keyReader = commd.ExecuteReader
                         commd.Dispose()
-                        If citReadr.Read Then
-                            offlineidkey = Convert.ToString(citReadr(0))
+                        If keyReader.Read Then
+                            offlineidkey = Convert.ToString(keyReader(0))
                         End If
-                        citReadr.Close()
+                        keyReader.Close()
                 End Select
             Loop
             'Distribution's Digital Form Table
@@ -405,12 +404,12 @@ Partial Public Class frmMain
             DISql = "SELECT Max(DigitalFormID) From DIDigitalForm;"
             dicommandt.CommandText = DISql
             dicommandt.Connection = connection
-            citReadr = dicommandt.ExecuteReader
+            keyReader = dicommandt.ExecuteReader
             dicommandt.Dispose()
-            If citReadr.Read Then
-                digitalformkey = Convert.ToString(citReadr(0))
+            If keyReader.Read Then
+                digitalformkey = Convert.ToString(keyReader(0))
             End If
-            citReadr.Close()
+            keyReader.Close()
 
             DISql = "INSERT INTO DIStandardOrderProcess(NonDigitalFormDescription, DigitalFormID, Fees, OrderingInstructions, TurnAround) " & _
             " VALUES ('" & SqlText(distinfo("nondig").ToString) _
@@ -427,13 +426,13 @@ Partial Public Class frmMain
             DISql = "SELECT Max(StandardOrderProcessID) From DIStandardOrderProcess;"
             dicommandt.CommandText = DISql
             dicommandt.Connection = connection
-            citReadr = dicommandt.ExecuteReader
+            keyReader = dicommandt.ExecuteReader
             dicommandt.Dispose()
 
-            If citReadr.Read Then
-                distandardkey = Convert.ToString(citReadr(0))
+            If keyReader.Read Then
+                distandardkey = Convert.ToString(keyReader(0))
             End If
-            citReadr.Close()
+            keyReader.Close()
 
             'Call time period function
             Call TimePeriod(distinfo("caldate").ToString, distinfo("begdate").ToString, _
@@ -457,12 +456,12 @@ Partial Public Class frmMain
             DISql = "SELECT Max(DistributionInfoID) From DIGeneral;"
             dicommandt.CommandText = DISql
             dicommandt.Connection = connection
-            citReadr = dicommandt.ExecuteReader
+            keyReader = dicommandt.ExecuteReader
             dicommandt.Dispose()
-            If citReadr.Read Then
-                distributionkey = Convert.ToString(citReadr(0))
+            If keyReader.Read Then
+                distributionkey = Convert.ToString(keyReader(0))
             End If
-            citReadr.Close()
+            keyReader.Close()
 
             'Enter the Distribution Contact ID
             Dim icon As Integer
@@ -587,7 +586,7 @@ Partial Public Class frmMain
     Private Sub TimePeriod(ByVal Calendar As String, ByVal BeginDate As String, ByVal EndDate As String, ByVal Currentness As String)
 
         Dim timecmd As String
-        Dim citReadr As IDataReader
+        Dim keyReader As IDataReader
 
         timecmd = "INSERT INTO SupTimePeriod(CalendarDate, BeginDate, EndDate, Currentness) " & _
             " VALUES ('" & SqlText(Calendar) _
@@ -601,11 +600,11 @@ Partial Public Class frmMain
 
 
             connection.Open()
-            Dim citcommand As OleDbCommand
-            citcommand = New OleDbCommand(timecmd)
-            citcommand.Connection = connection
+            Dim timeCommand As OleDbCommand
+            timeCommand = New OleDbCommand(timecmd)
+            timeCommand.Connection = connection
             Try
-                citcommand.ExecuteNonQuery()
+                timeCommand.ExecuteNonQuery()
             Catch ex As Exception
                 MsgBox(ex.Message)
                 timekey = ""
@@ -616,13 +615,13 @@ Partial Public Class frmMain
             ' happens in between.
             timecmd = "SELECT Max(TimePeriodID) FROM SupTimePeriod;"
 
-            citcommand.CommandText = timecmd
-            citcommand.Connection = connection
-            citReadr = citcommand.ExecuteReader
+            timeCommand.CommandText = timecmd
+            timeCommand.Connection = connection
+            keyReader = timeCommand.ExecuteReader
 
-            If citReadr.Read Then
+            If keyReader.Read Then
                 ' This sets the field, not a local, so DI_General can read it after the call.
-                timekey = Convert.ToString(citReadr(0))
+                timekey = Convert.ToString(keyReader(0))
             End If
         Finally
 
