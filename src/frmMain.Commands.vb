@@ -146,8 +146,8 @@ Partial Public Class frmMain
                   Information.Add(subReader.Name, subReader.ReadString())
                   metaFound = True
                   esriFound = True
-                  SecondQuote = Information("MetaID").ToString().IndexOf("}")
-                  TrimMetaID = Information("MetaID").ToString().Substring(1, SecondQuote - 1)
+                  ClosingBraceIndex = Information("MetaID").ToString().IndexOf("}")
+                  TrimMetaID = Information("MetaID").ToString().Substring(1, ClosingBraceIndex - 1)
                 Else
                   If Not metaFound Then Continue Do
                 End If

@@ -33,12 +33,10 @@ Partial Public Class frmMain
             Dim contacthours As ArrayList
             Dim contactphone As ArrayList
             Dim contactinst As ArrayList
-            Dim datacontentcounter As Integer
             Dim datacontentprevcounter As Integer
             Dim datacontentdate As ArrayList
             Dim datacontent As ArrayList
             Dim datacontentkey As Integer
-            Dim datacontentprevkey As Integer
             Dim conInformation As ArrayList
             Dim caldate As String
             Dim begdate As String
@@ -55,7 +53,6 @@ Partial Public Class frmMain
             Dim datasrccon As String
             Dim datetypsrctrue As Boolean
             Dim prevdatacontent As Boolean
-            Dim distcontrow As Integer
             Dim attrdef As String
             Dim attrlabl As String
             Dim attrdefs As String
@@ -276,7 +273,6 @@ Partial Public Class frmMain
 
                             Case "dataqual"
                                 xmlRead = xmltxtRead.ReadSubtree
-                                Dim prevcontent As String
                                 value = ""
                                 x = 1
                                 contactcorg = New ArrayList
@@ -286,13 +282,10 @@ Partial Public Class frmMain
                                 contacthours = New ArrayList
                                 contactphone = New ArrayList
                                 contactinst = New ArrayList
-                                datacontentcounter = 0
-                                datacontentprevkey = 0
                                 content = ""
                                 datetypsrctrue = False
                                 datacontentkey = 0
                                 datacontentprevcounter = 0
-                                prevcontent = ""
                                 ' The contact and step lists are recreated for each section. The
                                 ' data address lists are not declared here and are not reset at
                                 ' the section start; only the flushes below empty them.
@@ -313,7 +306,6 @@ Partial Public Class frmMain
                                 datasrctyp = ""
                                 datasrcci = ""
                                 prevdatacontent = False
-                                distcontrow = 0
 
                                 Do While xmlRead.Read
                                     If xmlRead.NodeType = XmlNodeType.Text Then
@@ -386,7 +378,6 @@ Partial Public Class frmMain
 
                                                                     'clear arrays
                                                                     contactcpers.Clear()
-                                                                    prevcontent = ""
                                                                     datacontent.Clear()
                                                                     datacontentdate.Clear()
                                                                     dataprod.Clear()
@@ -480,7 +471,6 @@ Partial Public Class frmMain
 
                                                                 'clear arrays
                                                                 contactcpers.Clear()
-                                                                prevcontent = ""
                                                                 datacontent.Clear()
                                                                 datacontentdate.Clear()
                                                                 dataprod.Clear()
@@ -573,7 +563,6 @@ Partial Public Class frmMain
                                                                     'clear arrays
 
                                                                     contactcpers.RemoveAt(0)
-                                                                    prevcontent = ""
                                                                     datacontent.RemoveAt(0)
                                                                     datacontentdate.RemoveAt(0)
                                                                     dataprod.RemoveAt(0)

@@ -150,7 +150,7 @@ Partial Public Class frmMain
 
     '*****Temp spatial online link reference key*****
     Dim OnlineLinkage As String = ""
-    Dim SecondQuote As Integer
+    Dim ClosingBraceIndex As Integer
 
     '*****Temp spatial Theme thesaurusperson key*****
     Dim themethesauruskey As String = ""
